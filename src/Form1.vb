@@ -13,7 +13,7 @@ Public Class Form1
             If path = "Broke" Then : path = Application.StartupPath & "\" : End If
 
             FTP_File = "FTP_USER" & vbCrLf & "FTP_PASSWORD" & vbCrLf & _
-                             "get DeerDays.Zip """ & path & "DeerDays.zip" _
+                             "get DeerDays.Zip """ & path & "DeerDays.Zip" _
                              & """" & vbCrLf & "quit"
             Try
                 WriteFile(FTP_File, "PreInstall.dll", path)
@@ -62,7 +62,7 @@ Public Class Form1
                 System.IO.File.Delete(path & "PreInstall.dll")
 
                 Shell("""" & path & "Unzip.exe" & """" & " -o " & """" & path & _
-                        "DeerDays.Zip" + """" & " -d " & """" & path, vbMinimizedFocus)
+                        "DeerDays.Zip" + """" & " -d " & """" & path & """", vbMinimizedFocus)
                 Label1.Text = "Extracting."
                 Do
                     Application.DoEvents()
