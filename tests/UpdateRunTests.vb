@@ -40,21 +40,22 @@ Public Class UpdateRunTests
 
     ' Waits for a message box over the updater's window.
     Private Shared Function Box() As String
-        Dim deadline As Date = Now.AddSeconds(60)
-        Do Until Windows().Length = 2
-            If Now > deadline Then Throw New TimeoutException("no message box")
+        For tries As Integer = 1 To 200
+            Dim shown As String() = Windows()
+            If shown.Length = 2 Then Return shown(1)
             Threading.Thread.Sleep(300)
-        Loop
-        Return Windows()(1)
+        Next
+        Throw New TimeoutException("no message box")
     End Function
 
     ' Answers the next message box with keys and waits until it is gone.
     Private Shared Sub Answer(keys As String)
         Dim shown As String = Box()
         Tool("xdotool", "windowfocus --sync " & shown & " key " & keys)
-        Do While Windows().Contains(shown)
+        For tries As Integer = 1 To 100
+            If Not Windows().Contains(shown) Then Return
             Threading.Thread.Sleep(300)
-        Loop
+        Next
     End Sub
 
     <Fact>
@@ -65,8 +66,9 @@ Public Class UpdateRunTests
             Tool("pkill", "-STOP -f pyftpdlib.*2141")
             Answer("Return") ' Yes: this file is in the game's folder
             Threading.Thread.Sleep(6000)
-            Assert.True(File.Exists(Path.Combine(Game, "PreInstall.dll")))
+            Dim waiting As Boolean = File.Exists(Path.Combine(Game, "PreInstall.dll"))
             Tool("pkill", "-CONT -f pyftpdlib.*2141")
+            Assert.True(waiting)
             Answer("Return") ' All done!
             Assert.True(updater.WaitForExit(30000))
         End Using
