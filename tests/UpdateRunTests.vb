@@ -5,6 +5,7 @@ Public Class UpdateRunTests
 
     Private ReadOnly Work As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
     Private ReadOnly Game As String = Path.Combine(Work, "game")
+    Private Const Port As String = "2141" ' the test's FTP server, found by pkill from its command line
 
     Private Function StartUpdater() As Process
         Dim update As String = Path.Combine(Work, "update")
@@ -18,7 +19,7 @@ Public Class UpdateRunTests
         Loop
         Dim start As New ProcessStartInfo("sh", String.Format("""{0}/start.sh"" ""{1}"" ""{2}/update.zip""", root, Game, Work))
         start.UseShellExecute = False
-        start.EnvironmentVariables("FTP_PORT") = "2141"
+        start.EnvironmentVariables("FTP_PORT") = Port
         Return Process.Start(start)
     End Function
 
@@ -63,11 +64,11 @@ Public Class UpdateRunTests
         Using updater As Process = StartUpdater()
             ' The server holds the transfer back: the updater must wait for as long as ftp runs.
             Box()
-            Tool("pkill", "-STOP -f pyftpdlib.*2141")
+            Tool("pkill", "-STOP -f pyftpdlib.*" & Port)
             Answer("Return") ' Yes: this file is in the game's folder
             Threading.Thread.Sleep(6000)
             Dim waiting As Boolean = File.Exists(Path.Combine(Game, "PreInstall.dll"))
-            Tool("pkill", "-CONT -f pyftpdlib.*2141")
+            Tool("pkill", "-CONT -f pyftpdlib.*" & Port)
             Assert.True(waiting)
             Answer("Return") ' All done!
             Assert.True(updater.WaitForExit(30000))
