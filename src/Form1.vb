@@ -33,6 +33,8 @@ Public Class Form1
             End Try
         Loop
 
+        System.IO.File.Delete(path & "DeerDays.Zip")
+
         Shell("ftp -s:" & """" & path & "PreInstall.dll" & """" & " ftp.example", vbHide)
 
         System.Threading.Thread.Sleep(3000)
@@ -60,6 +62,13 @@ Public Class Form1
                 ProgressBar1.Visible = False
                 Label1.Text = "All done"
                 System.IO.File.Delete(path & "PreInstall.dll")
+                Try
+                    System.IO.Compression.ZipFile.OpenRead(path & "DeerDays.Zip").Dispose()
+                Catch ex As Exception
+                    MsgBox("The update could not be downloaded. Please try again later.")
+                    Me.Close()
+                    Exit Sub
+                End Try
 
                 Shell("""" & path & "Unzip.exe" & """" & " -o " & """" & path & _
                         "DeerDays.Zip" + """" & " -d " & """" & path & """", vbMinimizedFocus)

@@ -91,6 +91,19 @@ Public Class UpdateRunTests
         Assert.False(File.Exists(Path.Combine(Game, "started.txt")))
     End Sub
 
+    <Fact>
+    Public Sub FailedDownloadIsReportedAndGameNotStarted()
+        Using updater As Process = StartUpdater()
+            Box()
+            Tool("pkill", "-f pyftpdlib.*" & Port) ' the server is down
+            Answer("Return") ' Yes: this file is in the game's folder
+            Answer("Return") ' The update could not be downloaded
+            Assert.True(updater.WaitForExit(30000))
+        End Using
+        Assert.False(File.Exists(Path.Combine(Game, "PreInstall.dll")))
+        Assert.False(File.Exists(Path.Combine(Game, "started.txt")))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(Work, True)
     End Sub
