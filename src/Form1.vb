@@ -19,9 +19,9 @@ Public Class Form1
                 WriteFile(FTP_File, "PreInstall.dll", path)
                 Exit Do
             Catch ex As Exception
-                Dim a As MsgBoxResult
-                a = MsgBox("Is this file in the DeerDays Directory?", vbYesNo)
-                Select Case a
+                Dim answer As MsgBoxResult
+                answer = MsgBox("Is this file in the DeerDays Directory?", vbYesNo)
+                Select Case answer
                     Case vbYes
                         path = "Broke"
                     Case vbNo
